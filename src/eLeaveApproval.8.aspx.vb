@@ -13,12 +13,6 @@ Imports System.Data.SqlClient
 Partial Class eLeaveApproval
     Inherits System.Web.UI.Page
 
-    ''' <summary>
-    ''' Column index of the leave row id in the parent grid rows. It must follow that grid's column
-    ''' order.
-    ''' </summary>
-    Const mintRowID_C As Integer = 16
-
     Protected Sub btnEMLL_Click(sender As Object, e As EventArgs) Handles btnEMLL.Click
         ' Flag 1 opens the maintenance page in EMLL mode; the other buttons set 0.
         Session("EMLL") = 1
