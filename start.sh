@@ -19,6 +19,7 @@ psql_su "-tc \"SELECT 1 FROM pg_roles WHERE rolname='$DB'\"" | grep -q 1 ||
   psql_su "-c \"CREATE ROLE $DB LOGIN PASSWORD '$DBPASS'\""
 psql_su "-tc \"SELECT 1 FROM pg_database WHERE datname='$DB'\"" | grep -q 1 ||
   psql_su "-c \"CREATE DATABASE $DB OWNER $DB\""
+psql_su "-c \"ALTER DATABASE $DB SET datestyle TO 'ISO, MDY'\""
 ./db/load.sh
 
 # The SQL Server stand-in.
