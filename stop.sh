@@ -1,7 +1,9 @@
 #!/bin/bash
-# Stops what start.sh started (all of it, or the services named).
+# Stops what start.sh started.
 cd "$(dirname "$0")"
-for s in ${@:-sqlserver}; do
+[ -f run/nginx.pid ] && nginx -p "$(pwd)/" -c conf/nginx.conf -s stop 2>/dev/null
+for s in fastcgi mail sqlserver; do
   if [ -f run/$s.pid ]; then kill $(cat run/$s.pid) 2>/dev/null; rm -f run/$s.pid; fi
 done
+sleep 0.5
 exit 0

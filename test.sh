@@ -1,5 +1,6 @@
 #!/bin/bash
-# Builds, then runs the tests.
+# Builds and starts everything (as start.sh does), then runs the tests against the running site.
 set -e
 cd "$(dirname "$0")"
-./build.sh
+./start.sh
+dotnet test tests/Tests.vbproj -nologo -v q --logger "console;verbosity=normal"
