@@ -254,10 +254,15 @@ CREATE TYPE leave_dates AS ("Approve" boolean, "Date" text, "LeaveConsumed" nume
     "Time" text, "Reason" text, "Employee Remarks" text, "ChargeToVL" boolean, "Supervisor Remarks" text,
     "Authorize" text, "Authorize2" text, "Manager Remarks" text, "Leave" text, "Shift" boolean);
 
-CREATE FUNCTION leave_dates_of(p_empcode text, p_hrowid int) RETURNS SETOF leave_dates LANGUAGE sql STABLE AS $$
-    SELECT d.approve, mdy(d.leave_date), d.leave_consumed, d.deduct, d.time_from || ' - ' || d.time_to,
-           h.reason, d.emp_remarks, d.charge_to_vl, d.sup_remarks, d.authorize, d.authorize2,
-           d.mgr_remarks, h.leavecode, d.shift
+-- With totals, every row carries the request's days (the modal reads them from the first row);
+-- without, each date's own.
+CREATE FUNCTION leave_dates_of(p_empcode text, p_hrowid int, p_totals boolean) RETURNS SETOF leave_dates
+LANGUAGE sql STABLE AS $$
+    SELECT d.approve, mdy(d.leave_date),
+           CASE WHEN p_totals THEN sum(d.leave_consumed) OVER () ELSE d.leave_consumed END,
+           CASE WHEN p_totals THEN sum(d.deduct) OVER () ELSE d.deduct END,
+           d.time_from || ' - ' || d.time_to, h.reason, d.emp_remarks, d.charge_to_vl, d.sup_remarks,
+           d.authorize, d.authorize2, d.mgr_remarks, h.leavecode, d.shift
       FROM leave_details d
       JOIN leave_headers h ON h.rowid = d.hrowid
       JOIN employees e ON e.biocode = h.biocode
@@ -266,10 +271,11 @@ CREATE FUNCTION leave_dates_of(p_empcode text, p_hrowid int) RETURNS SETOF leave
 $$;
 
 CREATE FUNCTION sp_leavedetails_forapproval(p_empcode text, p_hrowid int) RETURNS SETOF leave_dates
-LANGUAGE sql STABLE AS $$ SELECT * FROM leave_dates_of(p_empcode, p_hrowid) $$;
+LANGUAGE sql STABLE AS $$ SELECT * FROM leave_dates_of(p_empcode, p_hrowid, true) $$;
 
-CREATE FUNCTION sp_leaved_display(p_empcode text, p_x int, p_hrowid int, p_level int) RETURNS SETOF leave_dates
-LANGUAGE sql STABLE AS $$ SELECT * FROM leave_dates_of(p_empcode, p_hrowid) $$;
+-- Mode 1: for the request modal (totals); mode 2: the dates list.
+CREATE FUNCTION sp_leaved_display(p_empcode text, p_x int, p_hrowid int, p_mode int) RETURNS SETOF leave_dates
+LANGUAGE sql STABLE AS $$ SELECT * FROM leave_dates_of(p_empcode, p_hrowid, p_mode = 1) $$;
 
 CREATE FUNCTION sp_getleavecodes(p_empcode text) RETURNS TABLE ("LeaveCode" text) LANGUAGE sql STABLE AS $$
     SELECT b.leavecode FROM balances b JOIN employees e ON e.biocode = b.biocode

@@ -1,5 +1,6 @@
 -- Seed data: a small company of each role, with leave applications in each state.
--- Passwords: every seed user's password is "pass123".
+-- Passwords: every seed user's password is "pass123". SUP01 endorses for EMP01 and EMP02 and
+-- approves for EMP05; MGR01 approves what SUP01 endorsed; OFF01 approves for EMP03 and EMP04.
 INSERT INTO companies VALUES ('C01', 'Alpha Trading'), ('C02', 'Beta Logistics');
 INSERT INTO workdays VALUES ('D1', 'Monday', 1), ('D1', 'Tuesday', 2), ('D1', 'Wednesday', 3),
     ('D1', 'Thursday', 4), ('D1', 'Friday', 5);
@@ -13,18 +14,20 @@ INSERT INTO employees VALUES
     ('HR01',  'E-0001', 'Hannah', 'Reyes',  'hannah@localhost', 'C01', 'D1', NULL, NULL, true,  false, false, 'pass123'),
     ('MGR01', 'E-0002', 'Maria',  'Santos', 'maria@localhost',  'C01', 'D1', NULL, NULL, false, true,  false, 'pass123'),
     ('OFF01', 'E-0003', 'Oscar',  'Diaz',   'oscar@localhost',  'C02', 'D1', NULL, NULL, false, true,  false, 'pass123'),
-    ('SUP01', 'E-0004', 'Sam',    'Cruz',   'sam@localhost',    'C01', 'D1', NULL, 'MGR01', false, false, true, 'pass123'),
+    ('SUP01', 'E-0004', 'Sam',    'Cruz',   'sam@localhost',    'C01', 'D1', NULL, 'MGR01', false, true,  true, 'pass123'),
     ('EMP01', 'E-0101', 'Ella',   'Lim',    'ella@localhost',   'C01', 'D1', 'SUP01', 'MGR01', false, false, false, 'pass123'),
     ('EMP02', 'E-0102', 'Ben',    'Tan',    'ben@localhost',    'C01', 'D1', 'SUP01', 'MGR01', false, false, false, 'pass123'),
     ('EMP03', 'E-0103', 'Carla',  'Go',     'carla@localhost',  'C02', 'D1', NULL, 'OFF01', false, false, false, 'pass123'),
-    ('EMP04', 'E-0104', 'Dan',    'Yu',     'dan@localhost',    'C02', 'D1', NULL, 'OFF01', false, false, false, 'pass123');
+    ('EMP04', 'E-0104', 'Dan',    'Yu',     'dan@localhost',    'C02', 'D1', NULL, 'OFF01', false, false, false, 'pass123'),
+    ('EMP05', 'E-0105', 'Fe',     'Ramos',  'fe@localhost',     'C01', 'D1', NULL, 'SUP01', false, false, false, 'pass123');
 
 INSERT INTO balances VALUES
     ('EMP01', 'VL', 2), ('EMP01', 'SL', 8), ('EMP01', 'EL', 3), ('EMP01', 'NEL', 3), ('EMP01', 'SPL', 7),
     ('EMP02', 'VL', 12), ('EMP02', 'SL', 8), ('EMP02', 'EL', 3), ('EMP02', 'NEL', 3), ('EMP02', 'PL', 7),
     ('EMP03', 'VL', 10), ('EMP03', 'SL', 6), ('EMP03', 'ML', 105), ('EMP03', 'EMLL', 30), ('EMP03', 'NEL', 3),
     ('EMP03', 'MCW', 60),
-    ('EMP04', 'VL', 9), ('EMP04', 'SL', 5), ('EMP04', 'NEL', 3), ('EMP04', 'PL', 7);
+    ('EMP04', 'VL', 9), ('EMP04', 'SL', 5), ('EMP04', 'NEL', 3), ('EMP04', 'PL', 7),
+    ('EMP05', 'VL', 4), ('EMP05', 'SL', 4);
 
 INSERT INTO holidays (holiday_date, description) VALUES ('2026-12-24', 'Christmas Eve'), ('2026-12-25', 'Christmas Day'),
     ('2026-12-30', 'Rizal Day'), ('2026-12-31', 'New Year''s Eve'), ('2027-01-01', 'New Year''s Day');
@@ -45,7 +48,8 @@ INSERT INTO leave_headers VALUES
     (12, 'EMP01', 'VL',  '2026-10-01', 'Holiday',              'Approved',                false, false),
     (13, 'EMP02', 'EL',  '2026-12-15', 'Emergency at home',    'Pending',                 false, false),
     (14, 'EMP02', 'VL',  '2026-11-25', 'Trip',                 'Endorsed - Unauthorized', false, false),
-    (15, 'EMP04', 'VL',  '2026-09-01', 'Old trip',             'Approved',                true,  true);
+    (15, 'EMP04', 'VL',  '2026-09-01', 'Old trip',             'Approved',                true,  true),
+    (16, 'EMP05', 'SL',  '2026-12-14', 'Migraine',             'Pending',                 false, false);
 SELECT setval('leave_headers_rowid_seq', 100);
 
 -- hrowid, date, consumed, deduct, from, to, shift, charge to VL, employee remarks, approve, authorize, authorize2, supervisor remarks, manager remarks
@@ -70,7 +74,8 @@ INSERT INTO leave_details (hrowid, leave_date, leave_consumed, deduct, time_from
     (12, '2026-10-05', 1,   1, '08:00 AM', '05:00 PM', false, false, '', true, 'Yes', 'Yes', 'OK', 'OK'),
     (13, '2026-12-15', 0.5, 1, '01:00 PM', '05:00 PM', false, true, 'Water leak', false, '', '', '', ''),
     (14, '2026-12-02', 1,   1, '08:00 AM', '05:00 PM', false, false, 'Late filing', true, 'No', '', 'Filed late', ''),
-    (15, '2026-09-07', 1,   1, '08:00 AM', '05:00 PM', false, false, '', true, 'Yes', '', '', '');
+    (15, '2026-09-07', 1,   1, '08:00 AM', '05:00 PM', false, false, '', true, 'Yes', '', '', ''),
+    (16, '2026-12-11', 1,   1, '08:00 AM', '05:00 PM', false, false, 'Clinic visit', false, '', '', '', '');
 
 INSERT INTO attachments (biocode, upload_date, filename, size, date_from, date_to) VALUES
     ('EMP03', '2026-12-15', 'medcert.pdf', '1 KB', '2026-12-14', '2026-12-14');

@@ -25,6 +25,7 @@ Partial Class eLeaveApproval
 
             Call SQLServerConnect()
             Call GetNotifications()
+            Call LoadDropDowns()
 
             ' In this single-line If, every colon-separated statement after Then belongs to the
             ' Then branch up to the Else. Every statement after Else belongs to the Else branch. A

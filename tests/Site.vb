@@ -7,13 +7,15 @@ Imports Npgsql
 Public Class Browser
     Public Const BaseUrl As String = "http://127.0.0.1:8080/"
     Private ReadOnly client As HttpClient
+    Private ReadOnly noFollow As HttpClient
     Public Html As String = ""
     Public Url As String = ""
     Public ReadOnly Fields As New Dictionary(Of String, String)
 
     Public Sub New()
-        client = New HttpClient(New HttpClientHandler With {.CookieContainer = New CookieContainer(), .AllowAutoRedirect = True})
-        client.Timeout = TimeSpan.FromSeconds(60)
+        Dim cookies As New CookieContainer()
+        client = New HttpClient(New HttpClientHandler With {.CookieContainer = cookies}) With {.Timeout = TimeSpan.FromSeconds(60)}
+        noFollow = New HttpClient(New HttpClientHandler With {.CookieContainer = cookies, .AllowAutoRedirect = False})
     End Sub
 
     Public Shared Function LoggedIn(ByVal biocode As String) As Browser
@@ -41,6 +43,20 @@ Public Class Browser
         Return Post(form)
     End Function
 
+    ' Posts back as PostBack does, without following the answer's redirect; returns where it leads.
+    Public Function RedirectOf(ByVal target As String) As String
+        Dim form As New Dictionary(Of String, String)(Fields)
+        form("__EVENTTARGET") = target
+        form("__EVENTARGUMENT") = ""
+        Dim response = noFollow.PostAsync(New Uri(New Uri(Url), FormAction()), New FormUrlEncodedContent(form)).Result
+        Assert.Equal(HttpStatusCode.Found, response.StatusCode)
+        Return WebUtility.UrlDecode(response.Headers.Location.ToString())
+    End Function
+
+    Private Function FormAction() As String
+        Return WebUtility.HtmlDecode(Regex.Match(Html, "<form[^>]*action=""([^""]*)""").Groups(1).Value)
+    End Function
+
     ' Posts the form back with a submit button.
     Public Function Click(ByVal button As String) As Browser
         Dim form As New Dictionary(Of String, String)(Fields)
@@ -49,8 +65,7 @@ Public Class Browser
     End Function
 
     Public Function Post(ByVal form As Dictionary(Of String, String), Optional ByVal file As Tuple(Of String, String, Byte()) = Nothing) As Browser
-        Dim target As String = Regex.Match(Html, "<form[^>]*action=""([^""]*)""").Groups(1).Value
-        Dim address As New Uri(New Uri(Url), WebUtility.HtmlDecode(target))
+        Dim address As New Uri(New Uri(Url), FormAction())
         If file Is Nothing Then Return Load(client.PostAsync(address, New FormUrlEncodedContent(form)).Result)
         Dim content As New MultipartFormDataContent()
         For Each kv In form
@@ -87,7 +102,7 @@ Public Class Browser
         Next
         For Each m As Match In Regex.Matches(Html, "<textarea\b([^>]*)>(.*?)</textarea>", RegexOptions.IgnoreCase Or RegexOptions.Singleline)
             Dim a = Attributes(m.Groups(1).Value)
-            If a.ContainsKey("name") AndAlso Not a.ContainsKey("disabled") Then Fields(a("name")) = WebUtility.HtmlDecode(m.Groups(2).Value).TrimStart(ChrW(13), ChrW(10))
+            If a.ContainsKey("name") AndAlso Not a.ContainsKey("disabled") Then Fields(a("name")) = WebUtility.HtmlDecode(m.Groups(2).Value).TrimStart(ChrW(13), ChrW(10), ChrW(9))
         Next
         Return Me
     End Function
@@ -109,6 +124,23 @@ Public Class Browser
 
     Public Function Has(ByVal id As String) As Boolean
         Return Regex.IsMatch(Html, "\bid=""" & Regex.Escape(id) & """")
+    End Function
+
+    ' The texts of the visible cells of grdApproval, a row at a time.
+    Public Function ListRows() As List(Of String())
+        Dim table = Regex.Match(Html, "<table[^>]*id=""grdApproval"".*?</table>", RegexOptions.Singleline).Value
+        Return Regex.Matches(table, "<tr[^>]*onclick.*?</tr>", RegexOptions.Singleline).Cast(Of Match) _
+            .Select(Function(r) Regex.Matches(r.Value, "<td class=""tcell-center""[^>]*>(.*?)</td>").Cast(Of Match) _
+            .Select(Function(c) WebUtility.HtmlDecode(c.Groups(1).Value)).ToArray()).ToList()
+    End Function
+
+    ' The scripts that ask for an alert, as SendAlertJS('title','message','icon').
+    Public Function Alerts() As List(Of String)
+        Return Regex.Matches(Html, "SendAlertJS\([^;]*\);").Cast(Of Match).Select(Function(m) m.Value).ToList()
+    End Function
+
+    Public Function ShowsModal(ByVal id As String) As Boolean
+        Return Html.Contains("$('#" & id & "').modal('show')")
     End Function
 End Class
 

@@ -67,3 +67,7 @@ function initSignaturePad() {
 }
 
 $(initSignaturePad);
+
+// Mono writes a tab before the text of a multi-line text box; without this the browser would
+// post it back as part of the text.
+$(function () { $('textarea').each(function () { this.value = this.value.replace(/^\t+/, ''); }); });
