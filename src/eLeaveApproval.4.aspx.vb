@@ -436,7 +436,7 @@ Reload_Leave_Bal:
             If drpFiledLeaveType.Visible = True Then
                 gLeaveType = drpFiledLeaveType.SelectedItem.Text
             Else
-                gLeaveType = Trim(drpFiledLeaveType.Text) & ""
+                gLeaveType = Trim(txtFiledLeaveType.Text) & ""
             End If
 
             ' Index 0 is treated as not approved, as in UpdateRecords, so an ML application cannot
@@ -532,7 +532,7 @@ Reload_Leave_Bal:
             ' commit.
             If Trim(strError & "") <> "" Then
                 dbConn.RollbackTrans()
-                SendAlert("Error", Err.Description, "warning")
+                SendAlert("Error", strError, "warning")
                 UpdateRecords = False
             Else
                 dbConn.CommitTrans()

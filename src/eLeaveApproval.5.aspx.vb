@@ -283,9 +283,6 @@ Partial Public Class eLeaveApproval
 
             Dim smtp As New System.Net.Mail.SmtpClient
             smtp = New System.Net.Mail.SmtpClient(Session("EmailSVR").ToString)
-            ' The order matters: setting UseDefaultCredentials replaces Credentials, so the
-            ' explicit login assigned next is what is used.
-            smtp.UseDefaultCredentials = True
             smtp.Credentials = SMTPUserInfo
             smtp.DeliveryMethod = SmtpDeliveryMethod.Network
             Dim gPorts As String = Session("MailPorts").ToString

@@ -43,6 +43,13 @@ Public Class Browser
         Return Post(form)
     End Function
 
+    ' Posts the form with a submit button as a browser does with a file input (empty name: no file).
+    Public Function ClickWithFile(ByVal button As String, ByVal input As String, ByVal fileName As String, ByVal data As Byte()) As Browser
+        Dim form As New Dictionary(Of String, String)(Fields)
+        form(button) = "x"
+        Return Post(form, Tuple.Create(input, fileName, data))
+    End Function
+
     ' Posts back as PostBack does, without following the answer's redirect; returns where it leads.
     Public Function RedirectOf(ByVal target As String) As String
         Dim form As New Dictionary(Of String, String)(Fields)
@@ -71,7 +78,10 @@ Public Class Browser
         For Each kv In form
             content.Add(New StringContent(kv.Value), kv.Key)
         Next
-        content.Add(New ByteArrayContent(file.Item3), file.Item1, file.Item2)
+        Dim part As New ByteArrayContent(file.Item3)
+        part.Headers.ContentDisposition = New Headers.ContentDispositionHeaderValue("form-data") With {.Name = """" & file.Item1 & """", .FileName = """" & file.Item2 & """"}
+        part.Headers.ContentType = New Headers.MediaTypeHeaderValue("application/octet-stream")
+        content.Add(part)
         Return Load(client.PostAsync(address, content).Result)
     End Function
 
