@@ -152,7 +152,7 @@ SELECT empname(h.biocode)                                 AS "Employee",
        h.reason                                           AS "Reason",
        h.status                                           AS status,
        d.authorized                                       AS "Au",
-       d.days - d.authorized                              AS "Dn",
+       (d.days - d.authorized)::text                      AS "Dn",
        h.rowid                                            AS rowid,
        e.empcode                                          AS "EmpCode",
        CASE WHEN h.status = 'Approved' THEN 1 ELSE 0 END  AS "Approved",
@@ -177,7 +177,7 @@ SELECT empname(h.biocode)                                 AS "Employee",
 
 CREATE TYPE leave_list AS ("Employee" text, "Date Filed" text, "No. of Days" numeric, "Leave Type" text,
     "Leave Status" text, "EmpFull" text, "DateFiled" text, "Code" text, "From" text, "To" text, "Days" numeric,
-    "LeaveType" text, "Reason" text, status text, "Au" numeric, "Dn" numeric, rowid int, "EmpCode" text,
+    "LeaveType" text, "Reason" text, status text, "Au" numeric, "Dn" text, rowid int, "EmpCode" text,
     "Approved" int, "Disapproved" int, cancelled int, "Attachment" int, "Officer" text, "Officer2" text,
     "Biocode" text, "Endorsed" int);
 
@@ -206,6 +206,27 @@ CREATE FUNCTION "fn_Leave_ForEndorsements"(p_biocode text) RETURNS SETOF leave_l
 $$;
 CREATE FUNCTION fn_leave_forendorsements(p_biocode text) RETURNS SETOF leave_list LANGUAGE sql STABLE AS $$
     SELECT * FROM "fn_Leave_ForEndorsements"(p_biocode)
+$$;
+
+-- Amendment requests of the officer's staff (approval) or the supervisor's staff (endorsement):
+-- the request's columns, with the amendment's row id at 16, its status at 15 and the leave
+-- header id at 18.
+CREATE FUNCTION amendment_list(p_biocode text, p_endorsement boolean) RETURNS SETOF leave_list
+LANGUAGE sql STABLE AS $$
+    SELECT l."Employee", mdy(a.date_filed), a.days, t.leavedesc, a.status, l."EmpFull", mdy(a.date_filed),
+           a.leavecode, mdy(a.date_from), mdy(a.date_to), a.days, a.leavecode, a.remarks, l.status, l."Au",
+           a.status, a.rowid, l."EmpCode", l.rowid, l."Disapproved", l.cancelled, l."Attachment",
+           l."Officer", l."Officer2", l."Biocode", l."Endorsed"
+      FROM amendments a
+      JOIN v_leave_list l ON l.rowid = a.hrowid
+      JOIN leave_types t ON t.leavecode = a.leavecode
+     WHERE CASE WHEN p_endorsement THEN l.x_supervisor = p_biocode ELSE l.x_manager = p_biocode END
+$$;
+CREATE FUNCTION fn_amendment_forapproval(p_biocode text) RETURNS SETOF leave_list LANGUAGE sql STABLE AS $$
+    SELECT * FROM amendment_list(p_biocode, false)
+$$;
+CREATE FUNCTION fn_amendment_forendorsements(p_biocode text) RETURNS SETOF leave_list LANGUAGE sql STABLE AS $$
+    SELECT * FROM amendment_list(p_biocode, true)
 $$;
 
 CREATE FUNCTION sp_counterhrchecking() RETURNS TABLE ("HRCount" int) LANGUAGE sql STABLE AS $$

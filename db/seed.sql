@@ -77,6 +77,11 @@ INSERT INTO leave_details (hrowid, leave_date, leave_consumed, deduct, time_from
     (15, '2026-09-07', 1,   1, '08:00 AM', '05:00 PM', false, false, '', true, 'Yes', '', '', ''),
     (16, '2026-12-11', 1,   1, '08:00 AM', '05:00 PM', false, false, 'Clinic visit', false, '', '', '', '');
 
+-- Amendment requests: Carla moves her approved NEL; Ella moves her approved VL.
+INSERT INTO amendments (hrowid, date_filed, date_from, date_to, leavecode, days, remarks, status) VALUES
+    (4,  '2026-12-04', '2026-12-09', '2026-12-09', 'NEL', 1, 'School moved the meeting', 'Pending'),
+    (12, '2026-10-02', '2026-10-06', '2026-10-06', 'VL', 1, 'Flight rebooked', 'Pending');
+
 INSERT INTO attachments (biocode, upload_date, filename, size, date_from, date_to) VALUES
     ('EMP03', '2026-12-15', 'medcert.pdf', '1 KB', '2026-12-14', '2026-12-14');
 

@@ -342,6 +342,10 @@ Partial Class eLeaveApproval
 
                 End If
 
+            ElseIf Session("endorsements") = 0 Then 'amended leave request
+                StoredProcName = "fn_Amendment_ForApproval"
+            Else
+                StoredProcName = "fn_Amendment_ForEndorsements"
             End If
 
             If Session("amend") = 0 Then
@@ -405,7 +409,7 @@ Partial Class eLeaveApproval
                         End If
 
 
-                        mcomm = "Select * from " & StoredProcName & "('" & Replace(Session("Biocode").ToString, "'", "''") & "') A" & " " & mSortExp & mCriteria
+                        mcomm = "Select * from " & StoredProcName & "('" & Replace(Session("Biocode").ToString, "'", "''") & "') A" & " Order By " & mSortExp & mCriteria
                     End If
                 End If
 

@@ -345,7 +345,7 @@ Partial Class eLeaveApproval
             End If
 
             ' Email goes out only after UpdateRecords reports that the transaction committed.
-            If UpdateRecords(True) = True Then
+            If UpdateRecords(True, ViewState("ShiftMode")) = True Then
                 Call SendPanelToEmail(False)
                 Call SendEmail()
 

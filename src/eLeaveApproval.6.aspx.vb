@@ -147,7 +147,7 @@ Partial Public Class eLeaveApproval
             ' Editing is allowed for pending or endorsed-authorized requests, and for
             ' endorsed-unauthorized ones only when the staff has a supervisor. Everything else is
             ' shown read-only with its status.
-            If (CStr(ViewState("pStatus")).ToUpper = "PENDING" Or CStr(ViewState("pStatus")).ToUpper = "ENDORSED - AUTHORIZED") Or (CStr(ViewState("pStatus")).ToUpper = "ENDORSED - UNAUTHORIZED" And Session("WithSupervisor") = True) Then
+            If (CStr(ViewState("pStatus") & "").ToUpper = "PENDING" Or CStr(ViewState("pStatus") & "").ToUpper = "ENDORSED - AUTHORIZED") Or (CStr(ViewState("pStatus") & "").ToUpper = "ENDORSED - UNAUTHORIZED" And Session("WithSupervisor") = True) Then
                 drpFiledApproved.Visible = True
                 lblFiledStatus.Visible = False
 

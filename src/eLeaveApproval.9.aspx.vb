@@ -129,6 +129,7 @@ Partial Public Class eLeaveApproval
                         If CheckExistingLeave(CStr(ViewState("TransferDate"))) = False Then
                             ViewState("ShiftMode") = True
                             SendPanelToEmail(True)
+                            LoadGridViews(True)
                             AddDatePopup.Hide()
                             Exit Sub
                         Else
@@ -146,7 +147,21 @@ Partial Public Class eLeaveApproval
         Catch ex As Exception
         End Try
         ' Skipped only by the successful transfer path, which leaves through Exit Sub.
-        grdApproval_SelectedIndexChanged(sender, e)
+        grdApproval_SelectedIndexChanged(grdApproval, e)
+    End Sub
+    ''' <summary>
+    ''' The action cell of a grdLeaveDetails2 row opens the transfer popup for that leave date, with
+    ''' the leave code and date of the row and the date filed of its request.
+    ''' </summary>
+    Protected Sub grdLeaveDetails2_RowCommand(ByVal sender As Object, ByVal e As GridViewCommandEventArgs)
+        If e.CommandName <> "TransferDate" Then Exit Sub
+        Dim grdDetail2 As GridView = CType(sender, GridView)
+        Dim row As GridViewRow = CType(DirectCast(e.CommandSource, Control).NamingContainer, GridViewRow)
+        ViewState("LeaveCode") = Trim(row.Cells(GetConstant("Leave", Nothing, grdDetail2)).Text)
+        ViewState("LeaveDate") = Trim(row.Cells(GetConstant("Date", Nothing, grdDetail2)).Text)
+        ViewState("DateFiled") = Trim(CType(grdDetail2.NamingContainer, GridViewRow).Cells(gDateFiled).Text)
+        PanelSettings(False)
+        AddDatePopup.Show()
     End Sub
     Private Function CheckExistingLeave(Optional ByVal NewDate As String = "") As Boolean
         CheckExistingLeave = False

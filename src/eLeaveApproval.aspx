@@ -134,9 +134,24 @@
                     <ItemTemplate>
                         <asp:ImageButton ID="showhide" runat="server" CommandArgument="Show" OnClick="grdLeaveDetails2" ImageUrl="~/Icons/plus.png" OnClientClick="event.stopPropagation();" ToolTip="Leave dates" />
                         <asp:Panel ID="pnlgrdViewDetails2" runat="server" Visible="false" onclick="event.stopPropagation();">
-                            <asp:GridView ID="grdLeaveDetails2" runat="server" AutoGenerateColumns="true" OnRowDataBound="grdLeaveDetails2_RowDataBound" CssClass="table table-condensed">
+                            <asp:GridView ID="grdLeaveDetails2" runat="server" AutoGenerateColumns="false" OnRowDataBound="grdLeaveDetails2_RowDataBound"
+                                OnRowCommand="grdLeaveDetails2_RowCommand" CssClass="table table-condensed">
                                 <Columns>
-                                    <asp:TemplateField><ItemTemplate><span class="glyphicon glyphicon-calendar"></span></ItemTemplate></asp:TemplateField>
+                                    <asp:TemplateField><ItemTemplate><asp:LinkButton ID="btnTransfer" runat="server" CommandName="TransferDate" Text="Transfer" ToolTip="Transfer this date" /></ItemTemplate></asp:TemplateField>
+                                    <asp:BoundField DataField="Approve" HeaderText="Approve" />
+                                    <asp:BoundField DataField="Date" HeaderText="Date" />
+                                    <asp:BoundField DataField="LeaveConsumed" HeaderText="LeaveConsumed" />
+                                    <asp:BoundField DataField="Deduct" HeaderText="Deduct" />
+                                    <asp:BoundField DataField="Time" HeaderText="Time" />
+                                    <asp:BoundField DataField="Reason" HeaderText="Reason" />
+                                    <asp:BoundField DataField="Employee Remarks" HeaderText="Employee Remarks" />
+                                    <asp:BoundField DataField="ChargeToVL" HeaderText="ChargeToVL" />
+                                    <asp:BoundField DataField="Supervisor Remarks" HeaderText="Supervisor Remarks" />
+                                    <asp:BoundField DataField="Authorize" HeaderText="Authorize" />
+                                    <asp:BoundField DataField="Authorize2" HeaderText="Authorize2" />
+                                    <asp:BoundField DataField="Manager Remarks" HeaderText="Manager Remarks" />
+                                    <asp:BoundField DataField="Leave" HeaderText="Leave" />
+                                    <asp:BoundField DataField="Shift" HeaderText="Shift" />
                                 </Columns>
                             </asp:GridView>
                         </asp:Panel>
