@@ -178,18 +178,22 @@ Public Class TdsSession
         Return BitConverter.ToInt32(msg, 0)
     End Function
 
+    ' Runs one request's work; an error becomes an ERROR token and a done token with the error bit.
+    Private Shared Function Answer(ByVal doneToken As Byte, ByVal work As Action(Of TokenWriter)) As Byte()
+        Dim w As New TokenWriter()
+        Try
+            work(w)
+        Catch ex As Exception
+            w.ErrorToken(50000, 1, 16, ErrorText(ex))
+            w.Done(doneToken, DoneError, 0)
+        End Try
+        Return w.ToArray()
+    End Function
+
     Private Function Batch(ByVal msg As Byte()) As Byte()
         Dim start As Integer = SkipHeaders(msg)
         Dim sql As String = Encoding.Unicode.GetString(msg, start, msg.Length - start)
-        Dim w As New TokenWriter()
-        Try
-            Dim affected As Long = Execute(SqlRewriter.Rewrite(sql), Nothing, w, &HFD)
-            w.Done(&HFD, DoneCount, affected)
-        Catch ex As Exception
-            w.ErrorToken(50000, 1, 16, ErrorText(ex))
-            w.Done(&HFD, DoneError, 0)
-        End Try
-        Return w.ToArray()
+        Return Answer(&HFD, Sub(w) w.Done(&HFD, DoneCount, Execute(SqlRewriter.Rewrite(sql), Nothing, w, &HFD)))
     End Function
 
     Private Function Rpc(ByVal msg As Byte()) As Byte()
@@ -201,8 +205,7 @@ Public Class TdsSession
         While r.Position < msg.Length
             params.Add(r.Param())
         End While
-        Dim w As New TokenWriter()
-        Try
+        Return Answer(&HFE, Sub(w)
             If procName = "#10" OrElse procName.ToLowerInvariant() = "sp_executesql" Then
                 Dim named As New List(Of RpcParam)(params.Skip(2))
                 Execute(SqlRewriter.Rewrite(CStr(params(0).Value)), named, w, &HFF)
@@ -232,19 +235,14 @@ Public Class TdsSession
             End If
             w.Byte(&H79) : w.Int(0)
             w.Done(&HFE, 0, 0)
-        Catch ex As Exception
-            w.ErrorToken(50000, 1, 16, ErrorText(ex))
-            w.Done(&HFE, DoneError, 0)
-        End Try
-        Return w.ToArray()
+        End Sub)
     End Function
 
     Private Function Transaction(ByVal msg As Byte()) As Byte()
         Dim r As New TdsReader(msg, SkipHeaders(msg))
         Dim request As Integer = r.U16()
-        Dim w As New TokenWriter()
-        Dim descriptor(7) As Byte
-        Try
+        Return Answer(&HFD, Sub(w)
+            Dim descriptor As Byte()
             Select Case request
                 Case 5 ' begin
                     Execute("BEGIN", Nothing)
@@ -258,11 +256,7 @@ Public Class TdsSession
                     w.Byte(&HE3) : w.U16(1 + 1 + 9) : w.Byte(CByte(If(request = 7, 9, 10))) : w.Byte(0) : w.Byte(8) : w.Bytes(descriptor)
             End Select
             w.Done(&HFD, 0, 0)
-        Catch ex As Exception
-            w.ErrorToken(50000, 1, 16, ErrorText(ex))
-            w.Done(&HFD, DoneError, 0)
-        End Try
-        Return w.ToArray()
+        End Sub)
     End Function
 
     Private Shared Function ErrorText(ByVal ex As Exception) As String
