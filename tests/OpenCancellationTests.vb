@@ -27,6 +27,15 @@ Public Class OpenCancellationTests
         Return b.PostBack("cmdModalFilter")
     End Function
 
+    ' Ticks Carla's NEL on page 1 and Dan's SL on page 2 (the select-all boxes left alone), then proceeds.
+    Private Shared Function ProceedWithBothPagesTicked(ByVal b As Browser) As Browser
+        b.Fields("grdOpenCancellation$ctl02$cbSelect") = "on"
+        b.PostBack("grdOpenCancellation", "Page$2")
+        Assert.Equal("SL", Rows(b, "grdOpenCancellation")(0)(2))
+        b.Fields("grdOpenCancellation$ctl02$cbSelect") = "on"
+        Return b.Click("btnProceed")
+    End Function
+
     Private Shared Function Opened() As Long
         Return CLng(Db.Scalar("SELECT count(*) FROM opened_cancellations"))
     End Function
@@ -101,12 +110,7 @@ Public Class OpenCancellationTests
         Dim b = Searched()
         b.PostBack("btnProceed")
         Assert.Contains("SendAlertJS('Error','Open cancellation unsuccessful. Please select atleast one saved record to proceed.','warning');", b.Alerts())
-        ' Carla's NEL on page 1 and Dan's SL on page 2; the select-all box of page 2 is left alone.
-        b.Fields("grdOpenCancellation$ctl02$cbSelect") = "on"
-        b.PostBack("grdOpenCancellation", "Page$2")
-        Assert.Equal("SL", Rows(b, "grdOpenCancellation")(0)(2))
-        b.Fields("grdOpenCancellation$ctl02$cbSelect") = "on"
-        b.Click("btnProceed")
+        ProceedWithBothPagesTicked(b)
         Assert.True(b.ShowsModal("modConfirmation"))
         b.Fields("txtCancelRemarks") = ""
         b.PostBack("lnkOpenCancellation")
@@ -122,11 +126,7 @@ Public Class OpenCancellationTests
     <Fact>
     Public Sub O4_AProcedureErrorRollsEveryOpeningBack()
         Db.Reset()
-        Dim b = Searched()
-        b.Fields("grdOpenCancellation$ctl02$cbSelect") = "on"
-        b.PostBack("grdOpenCancellation", "Page$2")
-        b.Fields("grdOpenCancellation$ctl02$cbSelect") = "on"
-        b.Click("btnProceed")
+        Dim b = ProceedWithBothPagesTicked(Searched())
         ' Meanwhile Dan's SL was cancelled: its opening is refused, and Carla's is undone.
         Db.Scalar("UPDATE leave_headers SET cancelled = true WHERE rowid = 8")
         b.Fields("txtCancelRemarks") = "Employee asked"
