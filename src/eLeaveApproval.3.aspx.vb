@@ -268,9 +268,21 @@ Partial Class eLeaveApproval
         End Try
     End Sub
 
+    ''' <summary>
+    ''' The list's condition for the chosen employee and status (ALL adds none), naming the
+    ''' parameters @pEmpCode and @pStatus that LoadGrid gives the command.
+    ''' </summary>
     Private Function GetFilters() As String
         Try
             Dim wfilter As String = ""
+
+            If cmbEmployees.SelectedValue <> "ALL" Then
+                wfilter = "[EmpCode] = @pEmpCode"
+            End If
+            If cmbStatus.SelectedValue <> "ALL" Then
+                If wfilter <> "" Then wfilter = wfilter & " AND "
+                wfilter = wfilter & "[Leave Status] = @pStatus"
+            End If
 
             Return wfilter
 
@@ -415,11 +427,14 @@ Partial Class eLeaveApproval
 
             End If
 
-            mrecord = dbConn.Execute(mcomm)
+            ' ADO's Execute takes no parameters, so it runs the text only while no filter is set.
+            If wfilter = "" Then mrecord = dbConn.Execute(mcomm)
 
             With cmd
                 .CommandText = mcomm
                 .CommandType = CommandType.Text
+                .Parameters.AddWithValue("@pEmpCode", cmbEmployees.SelectedValue)
+                .Parameters.AddWithValue("@pStatus", cmbStatus.SelectedValue)
 
                 .Connection = constr
 

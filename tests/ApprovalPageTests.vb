@@ -48,7 +48,7 @@ Public Class ApprovalPageTests
     End Sub
 
     <Fact>
-    Public Sub A2_SortingFlipsTheOrderOnEveryClickAndTheFilterReloads()
+    Public Sub A2_SortingFlipsTheOrderOnEveryClickAndTheFilterNarrowsTheList()
         Db.Reset()
         Dim b = Browser.LoggedIn("MGR01")
         b.PostBack("grdApproval", "Sort$Employee")
@@ -56,9 +56,30 @@ Public Class ApprovalPageTests
         Assert.Equal({"Ella Lim", "Ben Tan"}, first)
         b.PostBack("grdApproval", "Sort$Employee")
         Assert.Equal({"Ben Tan", "Ella Lim"}, b.ListRows().Select(Function(r) r(0)))
-        b.PostBack("cmdFilters")
-        Assert.Equal(2, b.ListRows().Count)
-        Assert.Empty(b.Alerts())
+
+        ' SUP01's six endorsements: Ella Lim's four and Ben Tan's two, three of them pending.
+        Dim s = Browser.LoggedIn("SUP01")
+        s.PostBack("btnApproveEndorsed")
+        s.Fields("cmbEmployees") = "E-0102"
+        s.PostBack("cmdFilters")
+        Assert.Equal({"Ben Tan", "Ben Tan"}, s.ListRows().Select(Function(r) r(0)))
+        s.Fields("cmbEmployees") = "ALL"
+        s.Fields("cmbStatus") = "Pending"
+        s.PostBack("cmdFilters")
+        Assert.Equal({"Pending", "Pending", "Pending"}, s.ListRows().Select(Function(r) r(4)))
+        ' Sorting keeps the filter; both filters together narrow to what meets both.
+        s.PostBack("grdApproval", "Sort$Employee")
+        Assert.Equal({"Ella Lim", "Ella Lim", "Ben Tan"}, s.ListRows().Select(Function(r) r(0)))
+        s.Fields("cmbEmployees") = "E-0102"
+        s.PostBack("cmdFilters")
+        Assert.Equal({"Ben Tan"}, s.ListRows().Select(Function(r) r(0)))
+        s.Fields("cmbEmployees") = "ALL"
+        s.Fields("cmbStatus") = "ALL"
+        s.PostBack("cmdFilters")
+        Assert.Equal(5, s.ListRows().Count)
+        s.PostBack("grdApproval", "Page$2")
+        Assert.Single(s.ListRows())
+        Assert.Empty(s.Alerts())
     End Sub
 
     <Fact>
