@@ -286,8 +286,7 @@ LANGUAGE sql STABLE AS $$
            d.authorize, d.authorize2, d.mgr_remarks, h.leavecode, d.shift
       FROM leave_details d
       JOIN leave_headers h ON h.rowid = d.hrowid
-      JOIN employees e ON e.biocode = h.biocode
-     WHERE d.hrowid = p_hrowid AND e.empcode = p_empcode
+     WHERE d.hrowid = p_hrowid
      ORDER BY d.leave_date
 $$;
 

@@ -3,9 +3,8 @@
 Public Class LeaveDatesTests
 
     ' OFF01's list, newest first: the shift request (rowid 6) is row 0, the sick leave with its attachment row 2.
-    Private Shared Function Expanded() As Browser
-        Dim b = Browser.LoggedIn("OFF01")
-        b.PostBack("grdApproval", "Select$0")
+    ' Clicks the plus (or minus) button of row 0.
+    Private Shared Function Expand(ByVal b As Browser) As Browser
         Dim form As New Dictionary(Of String, String)(b.Fields)
         form("grdApproval$ctl02$showhide.x") = "4"
         form("grdApproval$ctl02$showhide.y") = "4"
@@ -13,7 +12,9 @@ Public Class LeaveDatesTests
     End Function
 
     Private Shared Function Transfer(ByVal newDate As String) As Browser
-        Dim b = Expanded()
+        Dim b = Browser.LoggedIn("OFF01")
+        b.PostBack("grdApproval", "Select$0")
+        Expand(b)
         b.PostBack("grdApproval$ctl02$grdLeaveDetails2$ctl02$btnTransfer")
         Assert.Contains("if(true)show();else hide();", b.Html)
         b.Fields("txtTransferDate") = newDate
@@ -23,19 +24,20 @@ Public Class LeaveDatesTests
     <Fact>
     Public Sub A7_TheDatesOfARequestOpenAndCloseAndAnAttachmentOpensItsFile()
         Db.Reset()
-        Dim b = Expanded()
+        ' No request is opened before: the plus button alone shows the request's two dates.
+        Dim b = Expand(Browser.LoggedIn("OFF01"))
         Dim dates = Regex.Match(b.Html, "<table[^>]*grdLeaveDetails2.*?</table>", RegexOptions.Singleline).Value
-        ' Two dates; the shift date is marked and its transfer enabled, the other not.
+        Assert.Contains("Night shift", dates)
+        Assert.Contains("Day shift", dates)
+        Assert.Contains("src=""Icons/minus.png""", b.Html)
+        Expand(b)
+        Assert.DoesNotContain("grdLeaveDetails2", b.Html)
+        ' With the pending request opened, the shift date is marked and its transfer enabled, the other not.
+        b.PostBack("grdApproval", "Select$0")
+        dates = Regex.Match(Expand(b).Html, "<table[^>]*grdLeaveDetails2.*?</table>", RegexOptions.Singleline).Value
         Assert.Equal(2, Regex.Matches(dates, "id=""[^""]*btnTransfer").Count)
         Assert.Contains("background-color:Cornsilk", dates)
         Assert.Single(Regex.Matches(dates, "<a [^>]*class=""aspNetDisabled"""))
-        Assert.Contains("Night shift", dates)
-        Assert.Contains("src=""Icons/minus.png""", b.Html)
-        Dim form As New Dictionary(Of String, String)(b.Fields)
-        form("grdApproval$ctl02$showhide.x") = "4"
-        form("grdApproval$ctl02$showhide.y") = "4"
-        b.Post(form)
-        Assert.DoesNotContain("grdLeaveDetails2", b.Html)
 
         b.PostBack("grdApproval", "Select$2")
         Assert.Contains("SaveToDisk(&#39;js/UploadFiles/EMP03/12-14-2026/medcert.pdf&#39;)", b.Html)
