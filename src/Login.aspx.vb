@@ -17,7 +17,7 @@ Partial Public Class Login
         Dim settings = ConfigurationManager.AppSettings
         Dim gDatabaseName As String = settings("Database")
         Using con As New SqlConnection("Data Source=" & settings("Server") & ";Integrated Security=False;User ID=" & gDatabaseName & ";pwd=" & settings("eLeave") & ";database=" & gDatabaseName)
-            Dim cmd As New SqlCommand("SELECT biocode, fname || ' ' || lname AS EmpName, is_hr, is_officer, is_officer2, depotcode FROM employees WHERE biocode = @Biocode AND password = @Password", con)
+            Dim cmd As New SqlCommand("SELECT biocode, fname, lname, is_hr, is_officer, is_officer2, depotcode FROM employees WHERE biocode = @Biocode AND password = @Password", con)
             cmd.Parameters.AddWithValue("@Biocode", Trim(txtBiocode.Text))
             cmd.Parameters.AddWithValue("@Password", txtPassword.Text)
             con.Open()
@@ -31,7 +31,7 @@ Partial Public Class Login
                     Session(key) = settings(key)
                 Next
                 Session("Biocode") = Trim(reader("biocode").ToString())
-                Session("EmpName") = reader("EmpName").ToString()
+                Session("EmpName") = reader("fname").ToString() & " " & reader("lname").ToString()
                 Session("IsHR") = IIf(CBool(reader("is_hr")), "1", "0")
                 Session("IsOfficer") = IIf(CBool(reader("is_officer")), "1", "0")
                 Session("IsOfficer2") = IIf(CBool(reader("is_officer2")), "1", "0")

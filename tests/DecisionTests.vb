@@ -43,7 +43,6 @@ Public Class DecisionTests
     Public Sub A4_TheOfficerApprovesARequestOfStaffWithoutASupervisor()
         Db.Reset()
         Dim signature = Path.Combine(Db.RootPath, "src", "images", "Signature", "Approval", "1.png")
-        File.Delete(signature)
         Dim b = Decide(Open(Browser.LoggedIn("OFF01"), "12/10/2026"), "Approved", "Yes")
         Save(b, "txtFiledManager", "Enjoy")
         Assert.Contains("SendAlertJS('Success','Leave has been processed and sent.','success');", b.Alerts())
@@ -55,7 +54,9 @@ Public Class DecisionTests
         Assert.NotNull(MailTo("hr.staff@localhost"))
         Assert.Equal(3, b.ListRows().Count)
         Assert.Equal("3", b.Text("lblOfficer1Notif"))
-        File.Delete(signature)
+        ' Reloading the seed makes the request pending again and takes its stored signature away.
+        Db.Reset()
+        Assert.False(File.Exists(signature))
     End Sub
 
     <Fact>

@@ -175,18 +175,17 @@ Public Module Db
         Return Regex.Match(File.ReadAllText(Path.Combine(Root, "src", "Web.config")), "key=""" & key & """ value=""([^""]*)""").Groups(1).Value
     End Function
 
-    ' Brings the database back to the seed, and empties the mailbox and the signature folders.
+    ' Brings the database (and with it the stored signatures) back to the seed, and empties the mailbox.
     Public Sub Reset()
         Dim p = Diagnostics.Process.Start(New Diagnostics.ProcessStartInfo(Path.Combine(Root, "db", "load.sh")) With {.UseShellExecute = False})
         p.WaitForExit()
         Assert.Equal(0, p.ExitCode)
-        For Each folder In {Path.Combine(Root, "run", "mail", "new"), Path.Combine(Root, "src", "images", "Signature")}
-            If Directory.Exists(folder) Then
-                For Each f In Directory.GetFiles(folder, "*", SearchOption.AllDirectories)
-                    File.Delete(f)
-                Next
-            End If
-        Next
+        Dim mail As String = Path.Combine(Root, "run", "mail", "new")
+        If Directory.Exists(mail) Then
+            For Each f In Directory.GetFiles(mail)
+                File.Delete(f)
+            Next
+        End If
     End Sub
 
     Public Function Scalar(ByVal sql As String, ParamArray values() As Object) As Object
