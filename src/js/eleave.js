@@ -71,3 +71,7 @@ $(initSignaturePad);
 // Mono writes a tab before the text of a multi-line text box; without this the browser would
 // post it back as part of the text.
 $(function () { $('textarea').each(function () { this.value = this.value.replace(/^\t+/, ''); }); });
+
+// The ModalPopupExtender popups lie outside the Bootstrap modals: an open modal must not take the
+// focus back from a popup's text boxes.
+$.fn.modal.Constructor.prototype.enforceFocus = function () { };
