@@ -45,6 +45,7 @@ Partial Class eLeaveApproval
                 lblHRNotifMobi.Text = mrecordFingerprint("HRCount").Value
                 divHRNotifMobi.Visible = (Val(mrecordFingerprint("HRCount").Value)) > 0
             End If 'end EOF record
+            mrecordFingerprint.Close()
 
             ' The HR badge adds the checking count to the amend label, which this branch never
             ' sets, so that part comes from the page as rendered. Val reads blank text as 0. For
@@ -107,6 +108,7 @@ Partial Class eLeaveApproval
                 divOfficer1NotifMobi.Visible = (Val(mrecordFingerprint("Officer1Count").Value)) > 0
 
             End If 'end EOF record :##
+            mrecordFingerprint.Close()
 
 
         Else
@@ -144,6 +146,7 @@ Partial Class eLeaveApproval
                 divOfficer2NotifMobi.Visible = (Val(mrecordFingerprint("Officer2Count").Value)) > 0
 
             End If 'end EOF record :##
+            mrecordFingerprint.Close()
 
         Else
 
@@ -177,6 +180,9 @@ Partial Class eLeaveApproval
         Else
 
             btnForApproval.Text = "RFL Application "
+
+            lblOfficerMainNotif.Text = 0
+            lblOfficerMainNotif.Visible = False
 
             lblOfficerMainNotifMobi.Text = 0
             lblOfficerMainNotifMobi.Visible = False
@@ -260,6 +266,7 @@ Partial Class eLeaveApproval
 
 
                 mrecord.Close()
+                mconstr.Close()
 
             End If
 

@@ -66,10 +66,14 @@ Partial Class eLeaveApproval
 
             mrecTmp = dbConn.Execute(strEXECQuery)
             ' GetRows returns a two-dimensional array, and For Each visits every element. Every
-            ' column of every returned row is added.
-            For Each FlgActive In mrecTmp.GetRows
-                WorkDays.Add(Trim(FlgActive))
-            Next
+            ' column of every returned row is added. GetRows fails on an empty result, so a depot
+            ' without work days is skipped.
+            If Not mrecTmp.EOF Then
+                For Each FlgActive In mrecTmp.GetRows
+                    WorkDays.Add(Trim(FlgActive))
+                Next
+            End If
+            mrecTmp.Close()
 
             If Not IsPostBack Then
                 panEmailMsg.Style.Add("display", "none")
@@ -335,7 +339,7 @@ Partial Class eLeaveApproval
                     strFilePath = ""
 
 
-                    If FileNameExt = ".png" Then
+                    If FileNameExt.ToLower = ".png" Then
                         strFileName = SignatureUploader.FileName
                         SignatureUploader.SaveAs(SystemDirectory)
 
@@ -519,7 +523,8 @@ Reload_Leave_Bal:
                 ' endorsements = 1.
                 If Session("endorsements") = 0 Then NewRemarksTextBox = txtFiledManager Else NewRemarksTextBox = txtFiledSupervisor
 
-                If Not LeaveDetailsChangeStatus(AuthBool, blnApproved, NewRemarksTextBox.Text, CInt(ViewState("pRowID").ToString())) Then Exit Function
+                ' LeaveDetailsChangeStatus has already rolled back when it returns False.
+                If Not LeaveDetailsChangeStatus(AuthBool, blnApproved, NewRemarksTextBox.Text, CInt(ViewState("pRowID").ToString())) Then UpdateRecords = False : Exit Function
                 'LogActivity
                 Call eLeaveLogs("Approval of IO", Session("Biocode"), Trim(txtFiledLeaveType.Text) & "" & " application of " & ViewState("StaffBiocode") & _
                                 " was " & IIf(Session("endorsements") = 1, IIf(Session("WithSupervisor"), "Endorsed", "Approved"), "Approved") _
@@ -542,6 +547,7 @@ Reload_Leave_Bal:
 
         Catch ex As Exception
             UpdateRecords = False
+            dbConn.RollbackTrans()
             CatchErrors()
         End Try
 

@@ -24,8 +24,8 @@ Partial Public Class eLeaveApproval
     Inherits System.Web.UI.Page
 
     ''' <summary>
-    ''' Returns False only when the procedure reports an error message. An exception rolls back and
-    ''' goes to CatchErrors, and the return value stays True.
+    ''' Returns False when the procedure reports an error message or throws; either way the work is
+    ''' rolled back.
     ''' </summary>
     Private Function LeaveDetailsChangeStatus(ByVal isAuthorize As Boolean, ByVal isApprove As Boolean, ByVal Remarks As String, ByVal HRowID As Integer) As Boolean
         Dim functionReturnValue As Boolean
@@ -56,6 +56,7 @@ Partial Public Class eLeaveApproval
             End With
 
         Catch ex As Exception
+            functionReturnValue = False
             dbConn.RollbackTrans()
             CatchErrors()
         End Try
@@ -67,7 +68,7 @@ Partial Public Class eLeaveApproval
             SendPanelToEmail(False)
             ModalMsgPopup.Hide()
         Catch ex As Exception
-
+            CatchErrors()
         End Try
     End Sub
 
@@ -104,6 +105,7 @@ Partial Public Class eLeaveApproval
             ' With no row there is no one to email, so nothing is sent.
             If qrySendPanelToEmail.EOF Then
                 SendAlert("Error", "Leave Application not found.", "warning")
+                qrySendPanelToEmail.Close()
                 Exit Sub
             End If
 
@@ -218,6 +220,7 @@ Partial Public Class eLeaveApproval
             qrySendPanelToEmail.Close()
             qrySendPanelToEmail = Nothing
         Catch ex As Exception
+            If qrySendPanelToEmail IsNot Nothing Then qrySendPanelToEmail.Close()
             CatchErrors()
         End Try
     End Sub
@@ -315,6 +318,8 @@ Partial Public Class eLeaveApproval
                     Continue For
                 End Try
             Next
+            smtp.Dispose()
+            mMailMessage.Dispose()
         End If
     End Sub
 

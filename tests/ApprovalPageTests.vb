@@ -17,6 +17,13 @@ Public Class ApprovalPageTests
         Assert.False(b.Has("btnApproveEndorsed"))
         Assert.False(b.Has("li_check"))
         Assert.False(b.Has("li_Maintenance"))
+        ' A depot without work days still lists the requests.
+        Db.Scalar("DELETE FROM workdays")
+        Assert.Equal(4, b.Get("eLeaveApproval.aspx").ListRows().Count)
+        ' Once nothing waits any more, the next postback hides the badge that showed 4.
+        Db.Scalar("UPDATE leave_headers SET status = 'Approved'")
+        b.PostBack("grdApproval", "Sort$Employee")
+        Assert.False(b.Has("lblOfficerMainNotif"))
     End Sub
 
     <Fact>

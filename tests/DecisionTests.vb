@@ -129,6 +129,22 @@ Public Class DecisionTests
         Assert.Equal(0L, Db.Scalar("SELECT count(*) FROM leave_details WHERE hrowid = 1 AND (approve OR mgr_remarks <> '')"))
         Assert.Equal(0L, Db.Scalar("SELECT count(*) FROM logs"))
         Assert.Empty(Db.Mails())
+        ' A database error in the detail procedure undoes the status change too, and mails no one.
+        Db.Scalar("UPDATE leave_headers SET status = 'Pending' WHERE rowid = 1")
+        Db.Scalar("ALTER TABLE leave_details ADD CHECK (mgr_remarks <> 'Late')")
+        Save(Decide(Open(Browser.LoggedIn("OFF01"), "12/10/2026"), "Approved", "Yes"), "txtFiledManager", "Late")
+        Assert.Equal("Pending", Status(1))
+        Assert.Equal(0L, Db.Scalar("SELECT count(*) FROM logs"))
+        Assert.Empty(Db.Mails())
+        ' One in the status procedure ends the transaction too, so it holds no lock.
+        Db.Scalar("ALTER TABLE leave_headers ADD CONSTRAINT no_approval CHECK (rowid <> 1 OR status <> 'Approved')")
+        Save(Decide(Open(Browser.LoggedIn("OFF01"), "12/10/2026"), "Approved", "Yes"), "txtFiledManager", "On time")
+        Assert.Equal(0L, Db.Scalar("SELECT count(*) FROM pg_stat_activity WHERE state LIKE 'idle in transaction%'"))
+        Db.Scalar("ALTER TABLE leave_headers DROP CONSTRAINT no_approval")
+        ' An upper-case extension is a PNG too, and is stored.
+        Save(Decide(Open(Browser.LoggedIn("OFF01"), "12/10/2026"), "Approved", "Yes"), "txtFiledManager", "On time", Nothing, "MINE.PNG", New Byte(5000) {})
+        Assert.Equal("Approved", Status(1))
+        Assert.Equal(5001L, New FileInfo(Path.Combine(Db.RootPath, "src", "images", "Signature", "Approval", "1.png")).Length)
     End Sub
 
     <Fact>

@@ -263,8 +263,9 @@ Namespace ADODB
             position = Math.Max(0, table.Rows.Count - 1)
         End Sub
 
-        ' ADO's array is (field, record), from the current record to the end.
+        ' ADO's array is (field, record), from the current record to the end; at EOF it fails.
         Public Function GetRows() As Object(,)
+            If EOF Then Throw New InvalidOperationException("Either BOF or EOF is True.")
             Dim rows As Integer = table.Rows.Count - position
             Dim result(table.Columns.Count - 1, rows - 1) As Object
             For r As Integer = 0 To rows - 1
