@@ -47,6 +47,7 @@ Partial Public Class eLeaveApproval
                 End If
             Else
                 SendAlert("Error", "Selected leave is already " & UCase(Row.Cells(mintTime_C).Text), "warning")
+                Exit Sub
             End If
 
             Dim strselect As String
@@ -243,6 +244,7 @@ Partial Public Class eLeaveApproval
 
                 rs.MoveNext()
             Next
+            rs.Close()
 
 
             LoadLeaveBalance()
@@ -271,7 +273,7 @@ Partial Public Class eLeaveApproval
                 Select Case Trim(getLeave).ToUpper
                     Case "VL"
                         drpFiledLeaveType.Visible = True
-                        drpFiledLeaveType.Visible = False
+                        txtFiledLeaveType.Visible = False
 
                     Case "EL", "UT"
                         drpFiledLeaveType.Visible = False

@@ -22,8 +22,8 @@ Partial Class eLeaveApproval
             ' Single quotes are doubled so the biocode stays inside the T-SQL string literal.
             Dim elb As String = "EXEC [sp_BalanceStatus] '" & Replace(CStr(ViewState("StaffBiocode")), "'", "''") & "'"
             Dim rs As ADODB.Recordset = dbConn.Execute(elb)
-            ' When no row comes back, the labels keep their previous text. Any error here is
-            ' swallowed without notice.
+            ' When no row comes back, the labels keep their previous text. An error is reported
+            ' by CatchErrors.
             If rs.EOF <> True Then
                 lblVL.Text = rs.Fields("VL").Value
                 lblSL.Text = rs.Fields("SL").Value
@@ -42,8 +42,9 @@ Partial Class eLeaveApproval
                 lblEmailMCW.Text = rs.Fields("MCW").Value
 
             End If
+            rs.Close()
         Catch ex As Exception
-
+            CatchErrors()
         End Try
     End Sub
     Protected Function CheckExistSignature(ByVal Path As String) As Boolean
@@ -120,6 +121,7 @@ Partial Class eLeaveApproval
                 End Select
                 rs.MoveNext()
             Next
+            rs.Close()
 
             Dim recStaff As ADODB.Recordset
             ' pRowID must already be in ViewState and hold a whole number. Otherwise ToString or
@@ -274,6 +276,7 @@ Partial Class eLeaveApproval
                 Else
                     dr("Stage") = ""
                 End If
+                rs.Close()
 
                 dr("Authorization") = drpfiledAuthorize.SelectedItem.Text
                 dr("Date") = DateFiled()

@@ -97,6 +97,7 @@ Partial Class eLeaveApproval
                 strSQL = "EXEC sp_ComputeUnauthorizedLeave " & CInt(ViewState("pRowID").ToString)
                 rsLeave = dbConn.Execute(strSQL)
                 Me.txtFiledDays.Text = rsLeave.Fields("TotalConsumedOrDeduct").Value
+                rsLeave.Close()
             Else
                 Me.txtFiledDays.Text = Session("tmpFiledDays")
             End If
@@ -168,6 +169,7 @@ Partial Class eLeaveApproval
                 If Not (rsLeave.EOF) Then
                     Me.txtFiledDays.Text = rsLeave.Fields("TotalConsumedOrDeduct").Value
                 End If
+                rsLeave.Close()
 
             End If
             ClientScript.RegisterStartupScript(Me.GetType(), "Show", "<script> $('#modEditLeave').modal('show');</script>")
@@ -293,7 +295,7 @@ Partial Class eLeaveApproval
             FileName = "" & Trim(btnDetails.Cells(1).Text)
 
             ' Each path segment is encoded because it sits inside a single-quoted script literal.
-            Me.Page.ClientScript.RegisterStartupScript(Me.GetType(), "OnClick", "SaveToDisk('js/UploadFiles/" + HttpUtility.JavaScriptStringEncode(FileName) + "/" + HttpUtility.JavaScriptStringEncode(LeaveDate) + "/" + HttpUtility.JavaScriptStringEncode(Emp) + "');return false")
+            Me.Page.ClientScript.RegisterStartupScript(Me.GetType(), "OnClick", "SaveToDisk('js/UploadFiles/" + HttpUtility.JavaScriptStringEncode(FileName) + "/" + HttpUtility.JavaScriptStringEncode(LeaveDate) + "/" + HttpUtility.JavaScriptStringEncode(Emp) + "');", True)
             ViewPDFPopUp.Show()
 
         End If

@@ -16,7 +16,7 @@ Partial Public Class eLeaveApproval
     End Function
 
     ''' <summary>
-    ''' Returns 1 when allowed and 0 otherwise. Unknown leave types and errors also give 0.
+    ''' Returns 1 when allowed and 0 otherwise. Unknown leave types give 0, and errors 1.
     ''' </summary>
     Private Function checkLateFiling(ByVal LeaveType As String, ByVal DateTo As String, Optional ByVal TransferDate As String = "") As Double
         Try
@@ -34,9 +34,8 @@ Partial Public Class eLeaveApproval
                     If WorkDays.Contains(i.DayOfWeek.ToString) Then
                         Dim rsHoliday = ExecuteQuery("SELECT RowID From fn_Holidays () WHERE CONVERT(VARCHAR(10), HolidayDate, 101) = ?", Format(i, "MM/dd/yyyy"))
 
-                        ' A counted day is skipped only when it is a holiday and already past
-                        ' DateTo.
-                        If Not rsHoliday.EOF And i > CDate(DateTo) Then
+                        ' A holiday is not counted.
+                        If Not rsHoliday.EOF Then
                         Else
                             xDays += 1
                         End If
@@ -92,6 +91,7 @@ Partial Public Class eLeaveApproval
 
             checkLateFiling = result
         Catch ex As Exception
+            checkLateFiling = 1
             CatchErrors()
         End Try
     End Function
@@ -110,7 +110,7 @@ Partial Public Class eLeaveApproval
             lblReqTransferToDate.Visible = False
             lblErrTransferSat.Visible = False
             ' For leave codes other than NEL and VL this is Nothing, so execution drops to the
-            ' empty Catch and only the grid refresh at the end runs.
+            ' Catch, which reports it, and only the grid refresh at the end runs.
             lblerrTransferDate.Visible = False
 
             If txtTransferDate.Text = Nothing Then
@@ -121,9 +121,9 @@ Partial Public Class eLeaveApproval
                 ' DayOfWeek.ToString gives English names such as "Monday", so WorkDays must hold
                 ' those names.
                 If WorkDays.Contains(ViewState("TransferDate").DayOfWeek.ToString) Then
-                    ' This branch runs when checkLateFiling returns 0, which also covers the error
-                    ' case. Any nonzero result shows the leave-type error instead. TransferDate is
-                    ' passed as DateTo and DateFiled as the start date.
+                    ' This branch runs when checkLateFiling returns 0. Any nonzero result, an error's
+                    ' included, shows the leave-type error instead. TransferDate is passed as DateTo
+                    ' and DateFiled as the start date.
                     If checkLateFiling(CStr(ViewState("LeaveCode")), CStr(ViewState("TransferDate")), CStr(ViewState("DateFiled"))) = False Then
                         'if transfer date available proceed here
                         If CheckExistingLeave(CStr(ViewState("TransferDate"))) = False Then
@@ -145,6 +145,7 @@ Partial Public Class eLeaveApproval
 
             End If
         Catch ex As Exception
+            CatchErrors()
         End Try
         ' Skipped only by the successful transfer path, which leaves through Exit Sub.
         grdApproval_SelectedIndexChanged(grdApproval, e)
@@ -179,7 +180,7 @@ Partial Public Class eLeaveApproval
         Dim xSQL = "EXEC sp_CheckExistingLeave ?, ?, ?"
         Dim rs As ADODB.Recordset = ExecuteQuery(xSQL, ViewState("StaffBiocode").ToString, LeaveDate, CStr(ViewState("LeaveCode")))
         ' In delete mode this returns False without reading the rows.
-        If ViewState("Mode") = "delete" Then Exit Function
+        If ViewState("Mode") = "delete" Then rs.Close() : Exit Function
         While rs.EOF = False
             dtr = dTable.NewRow
             dtr("Date") = CDate(rs.Fields("Date").Value).ToString(Session("dtFormat2"))
@@ -188,6 +189,7 @@ Partial Public Class eLeaveApproval
             CheckExistingLeave = True
             rs.MoveNext()
         End While
+        rs.Close()
 
         If CheckExistingLeave Then
             Dim dtView As DataView = dTable.DefaultView
@@ -220,6 +222,7 @@ Partial Public Class eLeaveApproval
             ' The postback closes the client modal, so it is reopened here.
             ClientScript.RegisterStartupScript(Me.GetType(), "Show", "<script> $('#modEditLeave').modal('show');</script>")
         Catch ex As Exception
+            CatchErrors()
         End Try
     End Sub
     Protected Sub SendAlert(ByVal Title As String, ByVal Msg As String, Optional ByVal ICN As String = "warning")

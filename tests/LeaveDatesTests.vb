@@ -46,13 +46,18 @@ Public Class LeaveDatesTests
         End Using
         b.Click("grdLeaveDetails3$ctl02$btnView")
         Assert.Matches("if\(true\)show\(\);else hide\(\);\}\)\(\);$", Regex.Match(b.Html, "document.getElementById\('panViewPDF'\).*?\}\)\(\);", RegexOptions.Singleline).Value)
+        ' View downloads the file too: its call stands in a script, as a statement of its own.
+        Assert.Matches("(?s)<script[^>]*>((?!</script>).)*SaveToDisk\('js/UploadFiles/EMP03/12-14-2026/medcert\.pdf'\);(?!return)", b.Html)
     End Sub
 
     <Fact>
     Public Sub A8_TransferRefusalsShowTheirLabelOrTheExistingLeave()
         Db.Reset()
+        ' With 12/15 a holiday, only 12/14 and 12/16 count towards the three days' notice.
+        Db.Scalar("INSERT INTO holidays (holiday_date, description) VALUES ('2026-12-15', 'Town fiesta')")
         Dim refusals = New Dictionary(Of String, String) From {
-            {"", "lblReqTransferToDate"}, {"01/23/2027", "lblErrTransferSat"}, {"12/15/2026", "lblerrTransferDateVL"}}
+            {"", "lblReqTransferToDate"}, {"01/23/2027", "lblErrTransferSat"}, {"12/15/2026", "lblerrTransferDateVL"},
+            {"12/17/2026", "lblerrTransferDateVL"}}
         For Each r In refusals
             Dim b = Transfer(r.Key)
             Assert.True(b.Has(r.Value), r.Value & " is not shown for '" & r.Key & "'")
@@ -93,6 +98,12 @@ Public Class LeaveDatesTests
         Assert.Equal("12/07/2026", b.Fields("txtFiledDateFrom"))
         Assert.Equal("Status", b.Text("lblFiledLabeling"))
         Assert.False(b.Has("btnEditUpdate"))
+        ' An amendment in another state only gets the warning, not the request opened before.
+        Db.Scalar("UPDATE amendments SET status = 'Cancelled'")
+        b.PostBack("grdApproval", "Sort$Employee")
+        b.PostBack("grdApproval", "Select$0")
+        Assert.Equal("SendAlertJS('Error','Selected leave is already APPROVED','warning');", b.Alerts().Single())
+        Assert.False(b.ShowsModal("modEditLeave"))
 
         Dim sup = Browser.LoggedIn("SUP01")
         sup.PostBack("btnApproveEndorsedAmend")
