@@ -398,6 +398,7 @@ Partial Public Class eLeaveOpenCancellation
             End If
         End With
         sqlRead.Close()
+        sqlCon.Close()
 
     End Sub
 
@@ -578,7 +579,7 @@ Partial Public Class eLeaveOpenCancellation
             End If
 
             ViewState("SortExpr") = ""
-            gServer = Left(Session("Server").ToString, InStr(Session("Server").ToString, "\") - 1)
+            gServer = Split(Session("Server").ToString, "\")(0)
             gServerName = Session("Server").ToString
             gDatabaseName = Session("Database").ToString
             lblEmpName.Text = Session("EmpName")
@@ -763,6 +764,8 @@ Partial Public Class eLeaveOpenCancellation
             dbConn.CommitTrans()
 
         Catch ex As Exception
+            SaveRecords = False
+            dbConn.RollbackTrans()
             CatchErrors()
         End Try
     End Function
@@ -943,6 +946,7 @@ Partial Public Class eLeaveOpenCancellation
 
             End With
             sqlRead.Close()
+            sqlCon.Close()
 
             txtFiledFrom.Text = ""
             txtFiledTo.Text = ""
@@ -989,13 +993,14 @@ Partial Public Class eLeaveOpenCancellation
                     .DataValueField = "LeaveCode"
                     .DataTextField = "LeaveCode"
                     .DataBind()
-                    .Items.Insert(1, New ListItem("--ALL--", "ALL"))
+                    .Items.Insert(0, New ListItem("--ALL--", "ALL"))
                 Else
                     cmbFiledLeaveType.Items.Clear()
                     .DataBind()
                 End If
             End With
             sqlRead.Close()
+            sqlCon.Close()
 
             txtFiledFrom.Text = ""
             txtFiledTo.Text = ""
@@ -1214,6 +1219,8 @@ Partial Public Class eLeaveOpenCancellation
 
 
         Catch ex As Exception
+            DeleteRecords = False
+            dbConn.RollbackTrans()
             CatchErrors()
         End Try
     End Function

@@ -133,6 +133,15 @@ Public Class OpenCancellationTests
         b.PostBack("lnkOpenCancellation")
         Assert.Contains("SendAlertJS('Error','Only approved leaves can be opened for cancellation (8 is Approved).','warning');", b.Alerts())
         Assert.Equal(1L, Opened())
+        ' A database error undoes them too, and the dialog keeps the remarks.
+        Db.Scalar("UPDATE leave_headers SET cancelled = false WHERE rowid = 8")
+        Db.Scalar("ALTER TABLE opened_cancellations ADD CHECK (hrowid <> 8)")
+        b = ProceedWithBothPagesTicked(Searched())
+        b.Fields("txtCancelRemarks") = "Employee asked"
+        b.PostBack("lnkOpenCancellation")
+        Assert.Equal("Employee asked", b.Fields("txtCancelRemarks"))
+        Assert.Equal(0L, Db.Scalar("SELECT count(*) FROM pg_stat_activity WHERE state LIKE 'idle in transaction%'"))
+        Assert.Equal(1L, Opened())
     End Sub
 
     <Fact>
@@ -147,6 +156,13 @@ Public Class OpenCancellationTests
         b.PostBack("cmdDelete")
         Assert.True(b.ShowsModal("modConfirmation"))
         Assert.True(b.Has("lblConfirmation"))
+        ' A database error keeps the opening, and ends the transaction.
+        Db.Scalar("CREATE FUNCTION keep() RETURNS trigger LANGUAGE plpgsql AS 'BEGIN RAISE EXCEPTION ''kept''; END'; " &
+                  "CREATE TRIGGER keep BEFORE DELETE ON opened_cancellations FOR EACH ROW EXECUTE FUNCTION keep()")
+        b.PostBack("lnkOpenedContinue")
+        Assert.Equal(0L, Db.Scalar("SELECT count(*) FROM pg_stat_activity WHERE state LIKE 'idle in transaction%'"))
+        Assert.Equal(1L, Opened())
+        Db.Scalar("DROP TRIGGER keep ON opened_cancellations")
         b.PostBack("lnkOpenedContinue")
         Assert.Contains("SendAlertJS('Success','Your selected application has been deleted.','success');", b.Alerts())
         Assert.Equal(0L, Opened())
