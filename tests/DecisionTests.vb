@@ -139,7 +139,7 @@ Public Class DecisionTests
         ' One in the status procedure ends the transaction too, so it holds no lock.
         Db.Scalar("ALTER TABLE leave_headers ADD CONSTRAINT no_approval CHECK (rowid <> 1 OR status <> 'Approved')")
         Save(Decide(Open(Browser.LoggedIn("OFF01"), "12/10/2026"), "Approved", "Yes"), "txtFiledManager", "On time")
-        Assert.Equal(0L, Db.Scalar("SELECT count(*) FROM pg_stat_activity WHERE state LIKE 'idle in transaction%'"))
+        Assert.Equal(0L, Db.OpenTransactions())
         Db.Scalar("ALTER TABLE leave_headers DROP CONSTRAINT no_approval")
         ' An upper-case extension is a PNG too, and is stored.
         Save(Decide(Open(Browser.LoggedIn("OFF01"), "12/10/2026"), "Approved", "Yes"), "txtFiledManager", "On time", Nothing, "MINE.PNG", New Byte(5000) {})

@@ -140,7 +140,7 @@ Public Class OpenCancellationTests
         b.Fields("txtCancelRemarks") = "Employee asked"
         b.PostBack("lnkOpenCancellation")
         Assert.Equal("Employee asked", b.Fields("txtCancelRemarks"))
-        Assert.Equal(0L, Db.Scalar("SELECT count(*) FROM pg_stat_activity WHERE state LIKE 'idle in transaction%'"))
+        Assert.Equal(0L, Db.OpenTransactions())
         Assert.Equal(1L, Opened())
     End Sub
 
@@ -160,7 +160,7 @@ Public Class OpenCancellationTests
         Db.Scalar("CREATE FUNCTION keep() RETURNS trigger LANGUAGE plpgsql AS 'BEGIN RAISE EXCEPTION ''kept''; END'; " &
                   "CREATE TRIGGER keep BEFORE DELETE ON opened_cancellations FOR EACH ROW EXECUTE FUNCTION keep()")
         b.PostBack("lnkOpenedContinue")
-        Assert.Equal(0L, Db.Scalar("SELECT count(*) FROM pg_stat_activity WHERE state LIKE 'idle in transaction%'"))
+        Assert.Equal(0L, Db.OpenTransactions())
         Assert.Equal(1L, Opened())
         Db.Scalar("DROP TRIGGER keep ON opened_cancellations")
         b.PostBack("lnkOpenedContinue")

@@ -200,6 +200,11 @@ Public Module Db
         End Using
     End Function
 
+    ' How many database sessions sit in a transaction that no one ends.
+    Public Function OpenTransactions() As Long
+        Return CLng(Scalar("SELECT count(*) FROM pg_stat_activity WHERE state LIKE 'idle in transaction%'"))
+    End Function
+
     ' The messages in the mailbox, as text.
     Public Function Mails() As List(Of String)
         Dim mail As String = Path.Combine(Root, "run", "mail", "new")
