@@ -94,9 +94,9 @@ Partial Class eLeaveApproval
                 .CommandText = "sp_LeaveH_ChangeStatus"
                 .CommandType = ADODB.CommandTypeEnum.adCmdStoredProc
                 .Parameters.Append(.CreateParameter("@pSuperiorLevel", ADODB.DataTypeEnum.adChar, ADODB.ParameterDirectionEnum.adParamInput, 1))
-                .Parameters.Append(.CreateParameter("@pProcessed", mintLeaveType_C, ADODB.ParameterDirectionEnum.adParamInput))
+                .Parameters.Append(.CreateParameter("@pProcessed", ADODB.DataTypeEnum.adBoolean, ADODB.ParameterDirectionEnum.adParamInput))
                 .Parameters.Append(.CreateParameter("@pID", ADODB.DataTypeEnum.adInteger, ADODB.ParameterDirectionEnum.adParamInput))
-                .Parameters.Append(.CreateParameter("@pisAuthorized", mintLeaveType_C, ADODB.ParameterDirectionEnum.adParamInput))
+                .Parameters.Append(.CreateParameter("@pisAuthorized", ADODB.DataTypeEnum.adBoolean, ADODB.ParameterDirectionEnum.adParamInput))
                 .Parameters.Append(.CreateParameter("@pErrMsg", ADODB.DataTypeEnum.adVarChar, ADODB.ParameterDirectionEnum.adParamOutput, 80))
             End With
 
@@ -104,8 +104,8 @@ Partial Class eLeaveApproval
                 .ActiveConnection = dbConn
                 .CommandText = "sp_LeaveD_ChangeStatus"
                 .CommandType = ADODB.CommandTypeEnum.adCmdStoredProc
-                .Parameters.Append(.CreateParameter("@pAuthorize", mintLeaveType_C, ADODB.ParameterDirectionEnum.adParamInput))
-                .Parameters.Append(.CreateParameter("@pApprove", mintLeaveType_C, ADODB.ParameterDirectionEnum.adParamInput))
+                .Parameters.Append(.CreateParameter("@pAuthorize", ADODB.DataTypeEnum.adBoolean, ADODB.ParameterDirectionEnum.adParamInput))
+                .Parameters.Append(.CreateParameter("@pApprove", ADODB.DataTypeEnum.adBoolean, ADODB.ParameterDirectionEnum.adParamInput))
                 .Parameters.Append(.CreateParameter("@pRemarks", ADODB.DataTypeEnum.adVarChar, ADODB.ParameterDirectionEnum.adParamInput, 300))
                 .Parameters.Append(.CreateParameter("@pHRowID", ADODB.DataTypeEnum.adInteger, ADODB.ParameterDirectionEnum.adParamInput))
                 .Parameters.Append(.CreateParameter("@pSuperiorLevel", ADODB.DataTypeEnum.adChar, ADODB.ParameterDirectionEnum.adParamInput, 1))

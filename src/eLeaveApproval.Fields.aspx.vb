@@ -26,21 +26,17 @@ Partial Public Class eLeaveApproval
     Dim gCode As Integer = 7
     Dim gFrom As Integer = 8
     Dim gTo As Integer = 9
-    Dim gDays As Integer = mintAuth_C
-    Dim gLeaveType As Integer = mintLeaveType_C
-    Dim gReason As Integer = mintReason_C
-    Dim gStatus As Integer = mintTime_C
-    Dim gAu As Integer = mintDeduct_C
-    Dim gDn As Integer = mintApprove1_C
-    Dim gID As Integer = mintRowID_C
-    Dim gEmpCode As Integer = mintEmpCode_C
-    Dim gApproved As Integer = mintRemark1_C
-    Dim gDisapproved As Integer = mintRemark2_C
-    Dim gCancelled As Integer = mintRemark3_C
-    ''' <summary>
-    ''' The literal indexes 21 to 25 must not coincide with any value the mint*_C constants above
-    ''' resolve to.
-    ''' </summary>
+    Dim gDays As Integer = 10
+    Dim gLeaveType As Integer = 11
+    Dim gReason As Integer = 12
+    Dim gStatus As Integer = 13
+    Dim gAu As Integer = 14
+    Dim gDn As Integer = 15
+    Dim gID As Integer = 16
+    Dim gEmpCode As Integer = 17
+    Dim gApproved As Integer = 18
+    Dim gDisapproved As Integer = 19
+    Dim gCancelled As Integer = 20
     Dim gAttachment As Integer = 21
     Dim gOfficer As Integer = 22
     Dim gOfficer2 As Integer = 23

@@ -289,13 +289,12 @@ Partial Class eLeaveApproval
             Dim Emp As String
 
             ' The date in the file path comes from txtFiledDateFrom, not from the clicked row.
-            ' Cell 1 holds the file name and cell 3 the employee.
             LeaveDate = Format(CDate(Me.txtFiledDateFrom.Text), Session("dtFormat"))
-            Emp = "" & Trim(btnDetails.Cells(3).Text)
-            FileName = "" & Trim(btnDetails.Cells(1).Text)
+            FileName = "" & Trim(btnDetails.Cells(AtchFileName).Text)
+            Emp = "" & Trim(btnDetails.Cells(AtchBiocode).Text)
 
             ' Each path segment is encoded because it sits inside a single-quoted script literal.
-            Me.Page.ClientScript.RegisterStartupScript(Me.GetType(), "OnClick", "SaveToDisk('js/UploadFiles/" + HttpUtility.JavaScriptStringEncode(FileName) + "/" + HttpUtility.JavaScriptStringEncode(LeaveDate) + "/" + HttpUtility.JavaScriptStringEncode(Emp) + "');", True)
+            Me.Page.ClientScript.RegisterStartupScript(Me.GetType(), "OnClick", "SaveToDisk('js/UploadFiles/" + HttpUtility.JavaScriptStringEncode(Emp) + "/" + HttpUtility.JavaScriptStringEncode(LeaveDate) + "/" + HttpUtility.JavaScriptStringEncode(FileName) + "');", True)
             ViewPDFPopUp.Show()
 
         End If
@@ -329,8 +328,8 @@ Partial Class eLeaveApproval
                 .CommandType = CommandType.Text
                 .Connection = Connection
                 .Parameters.AddWithValue("@EmpCode", Trim(Session("SelectedEmpCode")))
-                ' Cell mintRowID_C of the parent row must hold the leave row id.
-                .Parameters.AddWithValue("@RowID", row.Cells(mintRowID_C).Text)
+                ' Cell gID of the parent row must hold the leave row id.
+                .Parameters.AddWithValue("@RowID", row.Cells(gID).Text)
             End With
 
             With Adapter
@@ -442,20 +441,20 @@ Partial Class eLeaveApproval
             With e.Row
                 If .RowType = DataControlRowType.DataRow Or .RowType = DataControlRowType.Header Then
                     ' Hidden in both header and data rows so the visible columns stay aligned.
-                    .Cells(1).Visible = False
-                    .Cells(2).Visible = False
-                    .Cells(5).Visible = False
-                    .Cells(6).Visible = False
-                    .Cells(7).Visible = False
-                    .Cells(8).Visible = False
+                    .Cells(AtchBiocode).Visible = False
+                    .Cells(AtchUploaddate).Visible = False
+                    .Cells(AtchRowID).Visible = False
+                    .Cells(AtchFrom).Visible = False
+                    .Cells(AtchTo).Visible = False
+                    .Cells(AtchRowIndex).Visible = False
                 End If
 
                 If .RowType = DataControlRowType.DataRow Then
-                    ' The path is file/date/employee, built from cells 1, 7 and 3, which are
-                    ' hidden but still hold their text. A cell 7 that does not parse as a date
-                    ' throws and ends in CatchErrors.
-                    .Cells(0).Attributes.Add("onClick", "SaveToDisk('js/UploadFiles/" + HttpUtility.JavaScriptStringEncode(Trim(.Cells(1).Text) & "") + "/" & _
-                                             HttpUtility.JavaScriptStringEncode(CDate(e.Row.Cells(7).Text).ToString(Session("dtFormat")) & "") + "/" & HttpUtility.JavaScriptStringEncode(Trim(.Cells(3).Text) & "") + "');return false")
+                    ' The path is employee/date/file, built from the biocode, To and file name
+                    ' cells; the first two are hidden but still hold their text. A To cell that
+                    ' does not parse as a date throws and ends in CatchErrors.
+                    .Cells(AtchView).Attributes.Add("onClick", "SaveToDisk('js/UploadFiles/" + HttpUtility.JavaScriptStringEncode(Trim(.Cells(AtchBiocode).Text) & "") + "/" & _
+                                             HttpUtility.JavaScriptStringEncode(CDate(e.Row.Cells(AtchTo).Text).ToString(Session("dtFormat")) & "") + "/" & HttpUtility.JavaScriptStringEncode(Trim(.Cells(AtchFileName).Text) & "") + "');return false")
                 End If
             End With
 

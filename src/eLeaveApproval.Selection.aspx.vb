@@ -46,7 +46,7 @@ Partial Public Class eLeaveApproval
                     ViewState("pProcessed") = 1
                 End If
             Else
-                SendAlert("Error", "Selected leave is already " & UCase(Row.Cells(mintTime_C).Text), "warning")
+                SendAlert("Error", "Selected leave is already " & UCase(Row.Cells(gStatus).Text), "warning")
                 Exit Sub
             End If
 
