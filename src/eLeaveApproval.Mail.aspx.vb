@@ -28,11 +28,10 @@ Partial Public Class eLeaveApproval
     ''' rolled back.
     ''' </summary>
     Private Function LeaveDetailsChangeStatus(ByVal isAuthorize As Boolean, ByVal isApprove As Boolean, ByVal Remarks As String, ByVal HRowID As Integer) As Boolean
-        Dim functionReturnValue As Boolean
         Dim gmsg As String
         Try
             gmsg = ""
-            functionReturnValue = True
+            LeaveDetailsChangeStatus = True
 
             With mcommUpdateDetailsChangeStat
                 .Parameters("@pAuthorize").Value = isAuthorize
@@ -50,17 +49,16 @@ Partial Public Class eLeaveApproval
                     ' from the procedure means it refused the change, so the work is rolled back.
                     dbConn.RollbackTrans()
                     SendAlert("Error", gmsg, "warning")
-                    functionReturnValue = False
+                    LeaveDetailsChangeStatus = False
                     Exit Function
                 End If
             End With
 
         Catch ex As Exception
-            functionReturnValue = False
+            LeaveDetailsChangeStatus = False
             dbConn.RollbackTrans()
             CatchErrors()
         End Try
-        Return (functionReturnValue)
     End Function
 
     Protected Sub btnModalMsgPopupOk_Click(ByVal sender As Object, ByVal e As EventArgs) Handles btnModalMsgPopupOk.Click

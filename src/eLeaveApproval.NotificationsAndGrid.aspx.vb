@@ -20,17 +20,17 @@ Partial Class eLeaveApproval
     ''' </summary>
     Sub GetNotifications()
 
-        Dim mrecordFingerprint As New ADODB.Recordset
+        Dim rsOfficerCount As New ADODB.Recordset
         Dim mcommand As String = ""
 
         If CBool(Session("isHR")) = True Then
 
             mcommand = "EXEC sp_CounterHRChecking"
-            mrecordFingerprint = dbConn.Execute(mcommand)
+            rsOfficerCount = dbConn.Execute(mcommand)
 
             ' With no row, the count is reset to 0 and its badge hidden, so a value kept from an
             ' earlier request does not stay on the page.
-            If mrecordFingerprint.EOF Then
+            If rsOfficerCount.EOF Then
                 divHRNotif.Visible = False
                 lblHRNotif.Text = 0
 
@@ -38,14 +38,14 @@ Partial Class eLeaveApproval
                 lblHRNotifMobi.Text = 0
 
             Else
-                lblHRNotif.Text = mrecordFingerprint("HRCount").Value
+                lblHRNotif.Text = rsOfficerCount("HRCount").Value
 
-                divHRNotif.Visible = (Val(mrecordFingerprint("HRCount").Value)) > 0
+                divHRNotif.Visible = (Val(rsOfficerCount("HRCount").Value)) > 0
 
-                lblHRNotifMobi.Text = mrecordFingerprint("HRCount").Value
-                divHRNotifMobi.Visible = (Val(mrecordFingerprint("HRCount").Value)) > 0
+                lblHRNotifMobi.Text = rsOfficerCount("HRCount").Value
+                divHRNotifMobi.Visible = (Val(rsOfficerCount("HRCount").Value)) > 0
             End If 'end EOF record
-            mrecordFingerprint.Close()
+            rsOfficerCount.Close()
 
             ' The HR badge adds the checking count to the amend label, which this branch never
             ' sets, so that part comes from the page as rendered. Val reads blank text as 0. For
@@ -90,9 +90,9 @@ Partial Class eLeaveApproval
         If Session("isOfficer") = "1" Then
             ' Doubling single quotes keeps the Biocode inside the string literal. Appending ""
             ' turns a missing session value into an empty string.
-            mrecordFingerprint = dbConn.Execute("SELECT COUNT(*) as Officer1Count FROM [fn_Leave_ForApproval]('" & Replace(Session("Biocode") & "", "'", "''") & "')")
+            rsOfficerCount = dbConn.Execute("SELECT COUNT(*) as Officer1Count FROM [fn_Leave_ForApproval]('" & Replace(Session("Biocode") & "", "'", "''") & "')")
 
-            If mrecordFingerprint.EOF Then
+            If rsOfficerCount.EOF Then
                 lblOfficer1Notif.Text = 0
                 divOfficer1Notif.Visible = False
 
@@ -100,15 +100,15 @@ Partial Class eLeaveApproval
                 divOfficer1NotifMobi.Visible = False
             Else
 
-                lblOfficer1Notif.Text = mrecordFingerprint("Officer1Count").Value
+                lblOfficer1Notif.Text = rsOfficerCount("Officer1Count").Value
 
-                divOfficer1Notif.Visible = (Val(mrecordFingerprint("Officer1Count").Value)) > 0
+                divOfficer1Notif.Visible = (Val(rsOfficerCount("Officer1Count").Value)) > 0
 
-                lblOfficer1NotifMobi.Text = mrecordFingerprint("Officer1Count").Value
-                divOfficer1NotifMobi.Visible = (Val(mrecordFingerprint("Officer1Count").Value)) > 0
+                lblOfficer1NotifMobi.Text = rsOfficerCount("Officer1Count").Value
+                divOfficer1NotifMobi.Visible = (Val(rsOfficerCount("Officer1Count").Value)) > 0
 
             End If 'end EOF record :##
-            mrecordFingerprint.Close()
+            rsOfficerCount.Close()
 
 
         Else
@@ -128,9 +128,9 @@ Partial Class eLeaveApproval
         If Session("isOfficer2") = "1" Then
             ' Endorsements count only rows that are Pending and not cancelled. The approval count
             ' above counts every row the function returns.
-            mrecordFingerprint = dbConn.Execute("SELECT COUNT(*) as Officer2Count FROM [fn_Leave_ForEndorsements]('" & Replace(Session("Biocode") & "", "'", "''") & "') WHERE Status = 'Pending' and Cancelled = 0")
+            rsOfficerCount = dbConn.Execute("SELECT COUNT(*) as Officer2Count FROM [fn_Leave_ForEndorsements]('" & Replace(Session("Biocode") & "", "'", "''") & "') WHERE Status = 'Pending' and Cancelled = 0")
 
-            If mrecordFingerprint.EOF Then
+            If rsOfficerCount.EOF Then
                 lblOfficer2Notif.Text = 0
                 divOfficer2Notif.Visible = False
 
@@ -138,15 +138,15 @@ Partial Class eLeaveApproval
                 divOfficer2NotifMobi.Visible = False
             Else
 
-                lblOfficer2Notif.Text = mrecordFingerprint("Officer2Count").Value
+                lblOfficer2Notif.Text = rsOfficerCount("Officer2Count").Value
 
-                divOfficer2Notif.Visible = (Val(mrecordFingerprint("Officer2Count").Value)) > 0
+                divOfficer2Notif.Visible = (Val(rsOfficerCount("Officer2Count").Value)) > 0
 
-                lblOfficer2NotifMobi.Text = mrecordFingerprint("Officer2Count").Value
-                divOfficer2NotifMobi.Visible = (Val(mrecordFingerprint("Officer2Count").Value)) > 0
+                lblOfficer2NotifMobi.Text = rsOfficerCount("Officer2Count").Value
+                divOfficer2NotifMobi.Visible = (Val(rsOfficerCount("Officer2Count").Value)) > 0
 
             End If 'end EOF record :##
-            mrecordFingerprint.Close()
+            rsOfficerCount.Close()
 
         Else
 

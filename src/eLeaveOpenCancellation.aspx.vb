@@ -406,7 +406,7 @@ Partial Public Class eLeaveOpenCancellation
         Dim sqlString As String
         Dim sqlCon As New SqlConnection("Data Source=" & gServerName & ";Integrated Security=False;User ID=" & gDatabaseName & ";pwd=" & Session("eLeave") & ";database=" & gDatabaseName)
         Dim sqlCommand As New SqlCommand
-        Dim sqlBDsatdr As New SqlDataAdapter
+        Dim sqlAdapter As New SqlDataAdapter
         Dim ds As New DataSet
         Dim ds1 As DataSet = Nothing
 
@@ -436,7 +436,7 @@ Partial Public Class eLeaveOpenCancellation
                 .Parameters.AddWithValue("@Status", Trim(drpStatus.SelectedValue))
             End With
 
-            With sqlBDsatdr
+            With sqlAdapter
                 .SelectCommand = sqlCommand
                 .Fill(ds)
             End With
@@ -463,7 +463,7 @@ Partial Public Class eLeaveOpenCancellation
         Dim sqlString As String
         Dim sqlCon As New SqlConnection("Data Source=" & gServerName & ";Integrated Security=False;User ID=" & gDatabaseName & ";pwd=" & Session("eLeave") & ";database=" & gDatabaseName)
         Dim sqlCommand As New SqlCommand
-        Dim sqlBDsatdr As New SqlDataAdapter
+        Dim sqlAdapter As New SqlDataAdapter
         Dim ds As New DataSet
         Dim ds1 As DataSet = Nothing
 
@@ -494,7 +494,7 @@ Partial Public Class eLeaveOpenCancellation
                 .Parameters.AddWithValue("@DateTo", txtFiledTo.Text & "")
             End With
 
-            With sqlBDsatdr
+            With sqlAdapter
                 .SelectCommand = sqlCommand
                 .Fill(ds)
             End With
